@@ -46,6 +46,7 @@ Partial Class Form1
         Me.BackgroundWorkerRemoveApp_LM = New System.ComponentModel.BackgroundWorker()
         Me.chkboxHideDefaultApps = New System.Windows.Forms.CheckBox()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.btnClearLog = New System.Windows.Forms.Button()
         Me.TabControl1.SuspendLayout()
         Me.TabPage_CurrentUser.SuspendLayout()
         Me.TabPage_LocalMachine.SuspendLayout()
@@ -72,7 +73,7 @@ Partial Class Form1
         '
         Me.ProgressBar1.Location = New System.Drawing.Point(406, 454)
         Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(631, 23)
+        Me.ProgressBar1.Size = New System.Drawing.Size(539, 23)
         Me.ProgressBar1.TabIndex = 36
         '
         'TabControl1
@@ -250,11 +251,21 @@ Partial Class Form1
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Log"
         '
+        'btnClearLog
+        '
+        Me.btnClearLog.Location = New System.Drawing.Point(951, 454)
+        Me.btnClearLog.Name = "btnClearLog"
+        Me.btnClearLog.Size = New System.Drawing.Size(86, 23)
+        Me.btnClearLog.TabIndex = 43
+        Me.btnClearLog.Text = "Clear Log"
+        Me.btnClearLog.UseVisualStyleBackColor = True
+        '
         'Form1
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1049, 489)
+        Me.Controls.Add(Me.btnClearLog)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.chkboxHideDefaultApps)
         Me.Controls.Add(Me.chkboxHideSystemApps)
@@ -297,4 +308,5 @@ Partial Class Form1
     Friend WithEvents chkboxHideDefaultApps As CheckBox
     Friend WithEvents GroupBox1 As GroupBox
     Friend WithEvents chkboxAllUsers As CheckBox
+    Friend WithEvents btnClearLog As Button
 End Class

@@ -426,7 +426,7 @@ Public Class Form1
     End Sub
 
     '----------------------------------Misc----------------------------------
-    Private Sub btnClearLog_Click(sender As Object, e As EventArgs)
+    Private Sub btnClearLog_Click(sender As Object, e As EventArgs) Handles btnClearLog.Click
         Dim dialogResult As DialogResult = MessageBox.Show("Do you really want to clear the log?",
                                                 "Clear Log?",
                                                 MessageBoxButtons.YesNo,
