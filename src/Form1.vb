@@ -22,7 +22,7 @@ Public Class Form1
     ''' Matched exactly and case-sensitively against the package Name (current user tab) or
     ''' DisplayName (local machine tab). An entry that differs in any character is not hidden.
     ''' </summary>
-    Dim SystemApps_ReleaseBuild_Win10() As String = New String() {"CortanaListenUIApp", "DesktopLearning", "DesktopView", "DriverToaster", "EnvironmentsApp", "HoloCamera", "HoloItemPlayerApp", "HoloShell", "InputApp", "Microsoft.549981C3F5F10", "Microsoft.AAD.BrokerPlugin", "Microsoft.AccountsControl", "Microsoft.Advertising.Xaml", "Microsoft.Appconnector", "Microsoft.AsyncTextService", "Microsoft.BioEnrollment", "Microsoft.ConnectivityStore ", "Microsoft.CredDialogHost", "Microsoft.DesktopAppInstaller", "Microsoft.ECApp", "Microsoft.EdgeDevtoolsPlugin", "Microsoft.HEIFImageExtension", "Microsoft.LockApp", "Microsoft.MicrosoftEdge", "Microsoft.MicrosoftEdge.Stable", "Microsoft.MicrosoftEdgeDevToolsClient", "Microsoft.NET.CoreRuntime.1.1", "Microsoft.NET.CoreRuntime.2.1", "Microsoft.NET.Native.Framework.1.0", "Microsoft.NET.Native.Framework.1.1", "Microsoft.NET.Native.Framework.1.2", "Microsoft.NET.Native.Framework.1.3", "Microsoft.NET.Native.Framework.1.6", "Microsoft.NET.Native.Framework.1.7", "Microsoft.NET.Native.Framework.2.0", "Microsoft.NET.Native.Framework.2.2", "Microsoft.NET.Native.Runtime.1.0", "Microsoft.NET.Native.Runtime.1.1", "Microsoft.NET.Native.Runtime.1.3", "Microsoft.NET.Native.Runtime.1.4", "Microsoft.NET.Native.Runtime.1.6", "Microsoft.NET.Native.Runtime.1.7", "Microsoft.NET.Native.Runtime.2.0", "Microsoft.NET.Native.Runtime.2.2", "Microsoft.OneConnect", "Microsoft.PPIProjection", "Microsoft.Services.Store.Engagement", "Microsoft.StorePurchaseApp", "Microsoft.UI.Xaml.2.0", "Microsoft.UI.Xaml.2.8", "Microsoft.VCLibs.120.00", "Microsoft.VCLibs.120.00.Universal", "Microsoft.VCLibs.140.00", "Microsoft.VCLibs.140.00.Debug", "Microsoft.VCLibs.120.00.Debug.Universal", "Microsoft.VCLibs.140.00.UWPDesktop", "Microsoft.VP9VideoExtensions", "Microsoft.Wallet", "Microsoft.WebMediaExtensions", "Microsoft.WebpImageExtension", "Microsoft.Win32WebViewHost", "Microsoft.Windows.Apprep.ChxApp", "Microsoft.Windows.AssignedAccessLockApp", "Microsoft.Windows.CallingShellApp", "Microsoft.Windows.CapturePicker", "Microsoft.Windows.CloudExperienceHost", "Microsoft.Windows.ContentDeliveryManager", "Microsoft.Windows.Cortana", "Microsoft.Windows.HolographicFirstRun", "Microsoft.Windows.NarratorQuickStart", "Microsoft.Windows.ModalSharePickerHost", "Microsoft.Windows.OOBENetworkCaptivePortal", "Microsoft.Windows.OOBENetworkConnectionFlow", "Microsoft.Windows.ParentalControls", "Microsoft.Windows.PeopleExperienceHost", "Microsoft.Windows.PinningConfirmationDialog", "Microsoft.Windows.Search", "Microsoft.Windows.SecHealthUI", "Microsoft.Windows.SecondaryTileExperience", "Microsoft.Windows.SecureAssessmentBrowser", "Microsoft.Windows.ShellExperienceHost", "Microsoft.Windows.StartMenuExperienceHost", "Microsoft.Windows.XGpuEjectDialog", "Microsoft.Windows.WindowPicker", "Microsoft.WindowsFeedback", "Microsoft.WindowsFeedbackHub", "Microsoft.WindowsStore", "Microsoft.XboxGameCallableUI", "Microsoft.YourPhone", "MicrosoftWindows.Client.CBS", "MicrosoftWindows.UndockedDevKit", "NcsiUwpApp", "Windows.CBSPreview", "Windows.ContactSupport", "windows.devicesflow", "windows.immersivecontrolpanel", "Windows.MiracastView", "Windows.PrintDialog", "Windows.PurchaseDialog", "Microsoft.LanguageExperiencePacken-GB", "1527c705-839a-4832-9118-54d4Bd6a0c89", "c5e2524a-ea46-4f67-841f-6a9465d9d515", "E2A4F912-2574-4A75-9BB0-0D023378592B", "F46D4000-FD22-4DB4-AC8E-4E1DDDE828FE"}
+    Dim SystemApps_ReleaseBuild_Win10() As String = New String() {"CortanaListenUIApp", "DesktopLearning", "DesktopView", "DriverToaster", "EnvironmentsApp", "HoloCamera", "HoloItemPlayerApp", "HoloShell", "InputApp", "Microsoft.549981C3F5F10", "Microsoft.AAD.BrokerPlugin", "Microsoft.AccountsControl", "Microsoft.Advertising.Xaml", "Microsoft.Appconnector", "Microsoft.AsyncTextService", "Microsoft.BioEnrollment", "Microsoft.ConnectivityStore", "Microsoft.CredDialogHost", "Microsoft.DesktopAppInstaller", "Microsoft.ECApp", "Microsoft.EdgeDevtoolsPlugin", "Microsoft.HEIFImageExtension", "Microsoft.LockApp", "Microsoft.MicrosoftEdge", "Microsoft.MicrosoftEdge.Stable", "Microsoft.MicrosoftEdgeDevToolsClient", "Microsoft.NET.CoreRuntime.1.1", "Microsoft.NET.CoreRuntime.2.1", "Microsoft.NET.Native.Framework.1.0", "Microsoft.NET.Native.Framework.1.1", "Microsoft.NET.Native.Framework.1.2", "Microsoft.NET.Native.Framework.1.3", "Microsoft.NET.Native.Framework.1.6", "Microsoft.NET.Native.Framework.1.7", "Microsoft.NET.Native.Framework.2.0", "Microsoft.NET.Native.Framework.2.2", "Microsoft.NET.Native.Runtime.1.0", "Microsoft.NET.Native.Runtime.1.1", "Microsoft.NET.Native.Runtime.1.3", "Microsoft.NET.Native.Runtime.1.4", "Microsoft.NET.Native.Runtime.1.6", "Microsoft.NET.Native.Runtime.1.7", "Microsoft.NET.Native.Runtime.2.0", "Microsoft.NET.Native.Runtime.2.2", "Microsoft.OneConnect", "Microsoft.PPIProjection", "Microsoft.Services.Store.Engagement", "Microsoft.StorePurchaseApp", "Microsoft.UI.Xaml.2.0", "Microsoft.UI.Xaml.2.8", "Microsoft.VCLibs.120.00", "Microsoft.VCLibs.120.00.Universal", "Microsoft.VCLibs.140.00", "Microsoft.VCLibs.140.00.Debug", "Microsoft.VCLibs.120.00.Debug.Universal", "Microsoft.VCLibs.140.00.UWPDesktop", "Microsoft.VP9VideoExtensions", "Microsoft.Wallet", "Microsoft.WebMediaExtensions", "Microsoft.WebpImageExtension", "Microsoft.Win32WebViewHost", "Microsoft.Windows.Apprep.ChxApp", "Microsoft.Windows.AssignedAccessLockApp", "Microsoft.Windows.CallingShellApp", "Microsoft.Windows.CapturePicker", "Microsoft.Windows.CloudExperienceHost", "Microsoft.Windows.ContentDeliveryManager", "Microsoft.Windows.Cortana", "Microsoft.Windows.HolographicFirstRun", "Microsoft.Windows.NarratorQuickStart", "Microsoft.Windows.ModalSharePickerHost", "Microsoft.Windows.OOBENetworkCaptivePortal", "Microsoft.Windows.OOBENetworkConnectionFlow", "Microsoft.Windows.ParentalControls", "Microsoft.Windows.PeopleExperienceHost", "Microsoft.Windows.PinningConfirmationDialog", "Microsoft.Windows.Search", "Microsoft.Windows.SecHealthUI", "Microsoft.Windows.SecondaryTileExperience", "Microsoft.Windows.SecureAssessmentBrowser", "Microsoft.Windows.ShellExperienceHost", "Microsoft.Windows.StartMenuExperienceHost", "Microsoft.Windows.XGpuEjectDialog", "Microsoft.Windows.WindowPicker", "Microsoft.WindowsFeedback", "Microsoft.WindowsFeedbackHub", "Microsoft.WindowsStore", "Microsoft.XboxGameCallableUI", "Microsoft.YourPhone", "MicrosoftWindows.Client.CBS", "MicrosoftWindows.UndockedDevKit", "NcsiUwpApp", "Windows.CBSPreview", "Windows.ContactSupport", "windows.devicesflow", "windows.immersivecontrolpanel", "Windows.MiracastView", "Windows.PrintDialog", "Windows.PurchaseDialog", "Microsoft.LanguageExperiencePacken-GB", "1527c705-839a-4832-9118-54d4Bd6a0c89", "c5e2524a-ea46-4f67-841f-6a9465d9d515", "E2A4F912-2574-4A75-9BB0-0D023378592B", "F46D4000-FD22-4DB4-AC8E-4E1DDDE828FE"}
     Dim SystemApps_ReleaseBuild_Win11() As String = New String() {"Microsoft.AV1VideoExtension", "Microsoft.AVCEncoderVideoExtension", "Microsoft.ApplicationCompatibilityEnhancements", "Microsoft.MPEG2VideoExtension", "Microsoft.OneDriveSync", "Microsoft.RawImageExtension", "Microsoft.SecHealthUI", "Microsoft.UI.Xaml.2.3", "Microsoft.UI.Xaml.2.4", "Microsoft.UI.Xaml.2.7", "Microsoft.UI.Xaml.CBS", "Microsoft.Windows.AugLoop.CBS", "Microsoft.Windows.DevHome", "Microsoft.Windows.PrintQueueActionCenter", "Microsoft.WindowsAppRuntime.1.1", "Microsoft.WindowsAppRuntime.1.2", "Microsoft.WindowsAppRuntime.1.3", "Microsoft.WindowsAppRuntime.1.4", "Microsoft.WindowsAppRuntime.1.5", "Microsoft.WindowsAppRuntime.CBS", "MicrosoftWindows.Client.AIX", "MicrosoftWindows.Client.Core", "MicrosoftWindows.Client.FileExp", "MicrosoftWindows.Client.LKG", "MicrosoftWindows.Client.OOBE", "MicrosoftWindows.Client.Photon", "MicrosoftWindows.Client.WebExperience", "MicrosoftWindows.CrossDevice", "Microsoft.WinAppRuntime.DDLM", "MicrosoftCorporationII.WinAppRuntime.Main.1.3", "MicrosoftCorporationII.WinAppRuntime.Singleton"}
 
     ''' <summary>
@@ -51,10 +51,10 @@ Public Class Form1
     Dim DefaultItemsNotToShow() As String = {}
 
     ''' <summary>
-    ''' Shared by both fetch workers and reset when each one starts. The total logged after a fetch
-    ''' is correct only for the most recent fetch.
+    ''' Packages hidden by the last fetch of each tab, reset when that tab's fetch starts.
     ''' </summary>
     Dim ItemsNotToShowCount As Integer = 0
+    Dim ItemsNotToShowCount_LM As Integer = 0
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ProgressBar1.Style = ProgressBarStyle.Marquee
@@ -123,6 +123,9 @@ Public Class Form1
                     ProgressBar1.Visible = True
                     CheckedListBox_Apps_CU.Enabled = False
                     btnRemoveApp_CU.Enabled = False
+                    ' A fetch would clear the lists that the worker reads. RunWorkerCompleted
+                    ' enables Get Apps again and refreshes.
+                    btnGetApps_CU.Enabled = False
                     BackgroundWorkerRemoveApp_CU.RunWorkerAsync()
                 Else
                     CheckedListBox_Apps_CU.Enabled = True
@@ -205,6 +208,11 @@ Public Class Form1
         btnUncheckAll_CU.Enabled = True
         CheckedListBox_Apps_CU.Enabled = True
 
+        ' A fetch that threw, for example without elevation, is logged as an error.
+        If e.Error IsNot Nothing Then
+            rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Error: " & e.Error.Message & vbLf
+            Return
+        End If
         If chkboxAllUsers.Checked = True Then
             rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - List of apps for all users has been updated" & vbLf
         Else
@@ -234,6 +242,8 @@ Public Class Form1
                     ' prefix and the remaining ticked apps are still tried.
                     Try
                         _powerShell.Invoke()
+                        ' A failed removal is a non-terminating error, which Invoke does not throw.
+                        If _powerShell.HadErrors Then Throw New Exception("Removal failed")
                         removedApps &= AppList_CU.Item(a).Key & ", "
                     Catch ex As Exception
                         removedApps &= "Error: " & AppList_CU.Item(a).Key & ", "
@@ -302,6 +312,9 @@ Public Class Form1
                     ProgressBar1.Visible = True
                     CheckedListBox_Apps_LM.Enabled = False
                     btnRemoveApp_LM.Enabled = False
+                    ' A fetch would clear the lists that the worker reads. RunWorkerCompleted
+                    ' enables Get Apps again and refreshes.
+                    btnGetApps_LM.Enabled = False
                     BackgroundWorkerRemoveApp_LM.RunWorkerAsync()
                 Else
                     CheckedListBox_Apps_LM.Enabled = True
@@ -331,9 +344,9 @@ Public Class Form1
     End Sub
 
     Private Sub BackgroundWorkerGetApps_LM_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerGetApps_LM.DoWork
-        ' Shares the counter with the current user fetch. It is reset here so the local machine
-        ' total counts only provisioned packages.
-        ItemsNotToShowCount = 0
+        ' Has its own counter, so a current user fetch running at the same time does not change
+        ' the local machine total.
+        ItemsNotToShowCount_LM = 0
         Using _powerShell As PowerShell = PowerShell.Create()
             '--- Get AppX pacakge name and display name of installed app(s) ---
             _powerShell.AddCommand("Get-AppxProvisionedPackage")
@@ -354,7 +367,7 @@ Public Class Form1
                         count += 1
                     Else
                         count += 1
-                        ItemsNotToShowCount += 1
+                        ItemsNotToShowCount_LM += 1
                     End If
                 End If
             Next
@@ -380,8 +393,12 @@ Public Class Form1
         btnUncheckAll_LM.Enabled = True
         CheckedListBox_Apps_LM.Enabled = True
 
+        If e.Error IsNot Nothing Then
+            rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Error: " & e.Error.Message & vbLf
+            Return
+        End If
         rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - List of apps for local machine has been updated" & vbLf
-        rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Found total of " & AppCount_LM + ItemsNotToShowCount & " items - Showing " & AppCount_LM & " items" & vbLf
+        rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Found total of " & AppCount_LM + ItemsNotToShowCount_LM & " items - Showing " & AppCount_LM & " items" & vbLf
     End Sub
 
     Private Sub BackgroundWorkerRemoveApp_LM_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerRemoveApp_LM.DoWork
@@ -402,6 +419,7 @@ Public Class Form1
                     ' next ticked app.
                     Try
                         _powerShell.Invoke()
+                        If _powerShell.HadErrors Then Throw New Exception("Removal failed")
                         removedApps &= AppList_LM.Item(a).Key & ", "
                     Catch ex As Exception
                         removedApps &= "Error: " & AppList_LM.Item(a).Key & ", "

@@ -169,7 +169,9 @@ Public Class Form1Tests
         Assert.Equal(Store, StoreLines())
 
         Answer = DialogResult.Yes
-        Click("btnRemoveApp_CU")
+        Find(Of Button)("btnRemoveApp_CU").PerformClick()
+        Assert.False(Find(Of Button)("btnGetApps_CU").Enabled, "a fetch would clear the lists that the removal reads")
+        WaitIdle()
         Assert.Equal({"Are you sure?", "Are you sure?", ""}, Answered.Select(Function(box) box.Text))
         Assert.Contains("The following app(s) have been removed for current user: Error: Gamma.Pinned, Zeta.Tool", Log())
         Assert.Equal(Store.Where(Function(line) Not line.Contains("Zeta.Tool")), StoreLines())
@@ -203,7 +205,9 @@ Public Class Form1Tests
         ' Gone since the fetch, so its removal fails.
         IO.File.WriteAllLines(StorePath, Store.Where(Function(line) Not line.Contains("BingWeather_1_neutral")))
         Answer = DialogResult.Yes
-        Click("btnRemoveApp_LM")
+        Find(Of Button)("btnRemoveApp_LM").PerformClick()
+        Assert.False(Find(Of Button)("btnGetApps_LM").Enabled, "a fetch would clear the lists that the removal reads")
+        WaitIdle()
         Assert.Contains("The following app(s) have been removed for local machine: Alpha.Notes, Error: Microsoft.BingWeather", Log())
         Assert.DoesNotContain(StoreLines(), Function(line) line.Contains("Alpha.Notes_1_neutral"))
         Assert.Empty(Items("CheckedListBox_Apps_LM"))

@@ -9,6 +9,11 @@ Public Class PowerShell
     Implements IDisposable
 
     Private Command As String
+    ''' <summary>
+    ''' Set when Invoke wrote a non-terminating error, as a failed removal does; Invoke then
+    ''' returns without throwing.
+    ''' </summary>
+    Public ReadOnly Property HadErrors As Boolean
     Private ReadOnly Parameters As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
     Public Shared Function Create() As PowerShell
@@ -84,14 +89,15 @@ Public Class PowerShell
 
     ''' <summary>
     ''' Removes every line of the package given by -Package in the scopes, and writes the store
-    ''' back. Nothing is written when there is no such package or when it is NonRemovable.
+    ''' back. When there is no such package or it is NonRemovable, nothing is written and the
+    ''' failure is a non-terminating error.
     ''' </summary>
     Private Sub Remove(lines As List(Of String), storePath As String, scopes As String())
         Dim package As String = Parameters("Package")
         Dim matches As List(Of String()) = Packages(lines, scopes).Where(Function(fields) fields(2) = package).ToList()
-        If matches.Count = 0 Then Throw New ArgumentException("Package " & package & " was not found.")
-        If matches.Any(Function(fields) fields.Length > 3 AndAlso fields(3) = "NonRemovable") Then
-            Throw New InvalidOperationException("Removal failed: " & package & " is part of Windows and cannot be uninstalled.")
+        If matches.Count = 0 Or matches.Any(Function(fields) fields.Length > 3 AndAlso fields(3) = "NonRemovable") Then
+            _HadErrors = True
+            Return
         End If
         lines.RemoveAll(Function(line) matches.Any(Function(fields) line = String.Join(ControlChars.Tab, fields)))
         IO.File.WriteAllLines(storePath, lines)
