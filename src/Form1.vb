@@ -160,13 +160,13 @@ Public Class Form1
         ItemsNotToShowCount = 0
         ' Disposing the PowerShell instance at the end of the fetch also releases the runspace it
         ' created.
-        Using _poweshell As PowerShell = PowerShell.Create()
+        Using _powerShell As PowerShell = PowerShell.Create()
             '--- Get AppX pacakge name and full name of installed app(s) ---
-            _poweshell.AddCommand("Get-AppxPackage")
+            _powerShell.AddCommand("Get-AppxPackage")
             ' A switch parameter is added with no value. The same checkbox is read again at
             ' removal time, so tick it before fetching.
-            If chkboxAllUsers.Checked = True Then _poweshell.AddParameter("allusers")
-            Dim collection As Collection(Of PSObject) = _poweshell.Invoke()
+            If chkboxAllUsers.Checked = True Then _powerShell.AddParameter("allusers")
+            Dim collection As Collection(Of PSObject) = _powerShell.Invoke()
             Dim count As Integer = 0
             For Each app In collection
                 If Not app Is Nothing Then
