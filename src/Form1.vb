@@ -53,7 +53,7 @@ Public Class Form1
     ''' <summary>
     ''' Packages hidden by the last fetch of each tab, reset when that tab's fetch starts.
     ''' </summary>
-    Dim ItemsNotToShowCount As Integer = 0
+    Dim ItemsNotToShowCount_CU As Integer = 0
     Dim ItemsNotToShowCount_LM As Integer = 0
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -157,7 +157,7 @@ Public Class Form1
     Private Sub BackgroundWorkerGetApps_CU_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerGetApps_CU.DoWork
         ' Counts packages that a filter hid. The completion log adds it to AppCount_CU to report
         ' the total found.
-        ItemsNotToShowCount = 0
+        ItemsNotToShowCount_CU = 0
         ' Disposing the PowerShell instance at the end of the fetch also releases the runspace it
         ' created.
         Using _powerShell As PowerShell = PowerShell.Create()
@@ -179,7 +179,7 @@ Public Class Form1
                         count += 1
                     Else
                         count += 1
-                        ItemsNotToShowCount += 1
+                        ItemsNotToShowCount_CU += 1
                     End If
                 End If
             Next
@@ -221,7 +221,7 @@ Public Class Form1
 
         ' With 80 packages found and 20 hidden, this logs "Found total of 80 items - Showing 60
         ' items".
-        rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Found total of " & AppCount_CU + ItemsNotToShowCount & " items - Showing " & AppCount_CU & " items" & vbLf
+        rtbLog.Text &= DateTime.Now.ToString("HH:mm:ss tt") + " - Found total of " & AppCount_CU + ItemsNotToShowCount_CU & " items - Showing " & AppCount_CU & " items" & vbLf
     End Sub
 
     Private Sub BackgroundWorkerRemoveApp_CU_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerRemoveApp_CU.DoWork
