@@ -161,7 +161,7 @@ Public Class Form1
         ' Disposing the PowerShell instance at the end of the fetch also releases the runspace it
         ' created.
         Using _powerShell As PowerShell = PowerShell.Create()
-            '--- Get AppX pacakge name and full name of installed app(s) ---
+            '--- Get AppX package name and full name of installed app(s) ---
             _powerShell.AddCommand("Get-AppxPackage")
             ' A switch parameter is added with no value. The same checkbox is read again at
             ' removal time, so tick it before fetching.
@@ -234,7 +234,7 @@ Public Class Form1
                 ' A new instance is created for each package. Calling AddCommand again on the same
                 ' instance would add to its pipeline instead of starting a separate command.
                 Using _powerShell As PowerShell = PowerShell.Create()
-                    '--- Remove AppX pacakges based on package name for current user ----
+                    '--- Remove AppX packages based on package name for current user ----
                     _powerShell.AddCommand("Remove-AppxPackage")
                     If chkboxAllUsers.Checked = True Then _powerShell.AddParameter("allusers")
                     _powerShell.AddParameter("Package", AppList_CU.Item(a).Value)
@@ -348,7 +348,7 @@ Public Class Form1
         ' the local machine total.
         ItemsNotToShowCount_LM = 0
         Using _powerShell As PowerShell = PowerShell.Create()
-            '--- Get AppX pacakge name and display name of installed app(s) ---
+            '--- Get AppX package name and display name of installed app(s) ---
             _powerShell.AddCommand("Get-AppxProvisionedPackage")
             ' "online" targets the running Windows installation rather than an offline image.
             _powerShell.AddParameter("online")
@@ -411,7 +411,7 @@ Public Class Form1
                 ' A new instance is created for each package, so each Invoke runs only one
                 ' removal.
                 Using _powerShell As PowerShell = PowerShell.Create()
-                    '--- Remove AppX pacakges based on package name for local machine ----
+                    '--- Remove AppX packages based on package name for local machine ----
                     _powerShell.AddCommand("Remove-AppxProvisionedPackage")
                     _powerShell.AddParameter("online")
                     _powerShell.AddParameter("Package", AppList_LM.Item(a).Value)
